@@ -321,7 +321,8 @@ Public Class Form1
         End If
 
 tyousa:
-        ' 選択中の欄を入れ替えても Mono は SelectedIndexChanged を起こさないので、ここで読み直す。
+        ' Mono raises no SelectedIndexChanged when the chosen slot's item is replaced, so the folder is
+        ' read again here.
         Call foruda_go()
         If Button4.Enabled Then Call Button4.PerformClick()
     End Sub

@@ -1,6 +1,6 @@
 ''' <summary>
-''' ListView1.ListViewItemSorter に渡すソーター。指定列のサブアイテムの文字列で並べるので、
-''' 同じ値（2 はサイズ、3 はハッシュ値）の行が隣り合う。
+''' The sorter set as ListView1.ListViewItemSorter. It orders rows by the text of the sub-item in the
+''' given column (2 is the size, 3 the MD5), so rows with equal values end up next to each other.
 ''' </summary>
 Public Class ListViewItemComparer
     Implements IComparer

@@ -1,5 +1,5 @@
-' Windows のシェルの代用品（Mono 用）: CreateObject("Shell.Application") が作るクラス。
-' ShellExecute は開くように頼まれたファイルを 1 行出す。
+' Stand-in for the Windows shell under Mono: the class that CreateObject("Shell.Application") makes.
+' ShellExecute prints one line naming the file it was asked to open.
 <System.Runtime.InteropServices.ProgId("Shell.Application")>
 Public Class ShellApplication
     Public Sub ShellExecute(ByVal file As String)

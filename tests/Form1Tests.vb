@@ -1,7 +1,7 @@
 Imports System.Reflection
 
-' Form1 を本物のまま開き、ボタン・キー・ドロップ・メッセージボックスへの答えで動かす。
-' 設定.ini と 説明.html は、本番と同じく Application.StartupPath（ここではテストホストの exe のフォルダ）に置く。
+' Drives the real Form1 through its buttons, keys, drops and answers to its message boxes.
+' 設定.ini and 説明.html go where the program looks: Application.StartupPath, here the test host's folder.
 Public Class Form1Tests
     Implements IDisposable
 
@@ -20,7 +20,7 @@ Public Class Form1Tests
         Directory.Delete(dir, True)
     End Sub
 
-    ''' <summary>a1～a3 と b1・b2 が重複。c は a と同じサイズで中身違い、d はサイズが一つだけ、z1・z2 は 0 バイト。</summary>
+    ''' <summary>a1-a3 and b1-b2 are copies; c has a's size but not its content, d a size of its own, z1 and z2 zero bytes.</summary>
     Private Sub MakeFiles()
         For Each n In {"a1.jpg", "a2.jpg", "a3.jpg"} : File.WriteAllText(Path.Combine(dir, n), "aaaa") : Next
         For Each n In {"b1.jpg", "b2.jpg"} : File.WriteAllText(Path.Combine(dir, n), "bb") : Next
@@ -43,7 +43,7 @@ Public Class Form1Tests
         Return form
     End Function
 
-    ''' <summary>act の間に出るメッセージボックスすべてに answer で答え、その文を返す。</summary>
+    ''' <summary>Answers every message box shown during act with answer, and returns their texts.</summary>
     Private Function Answering(ByVal answer As DialogResult, ByVal act As Action) As String
         Dim said As String = ""
         Dim t As New Timer With {.Interval = 50}
@@ -115,7 +115,6 @@ Public Class Form1Tests
     <Fact>
     Public Sub Scan_KeepsSizeAndHashDuplicatesColoursAndTicksThem()
         Scanned()
-        ' c は a とサイズだけ同じ、d は一つだけのサイズ、0 バイトは載らない。
         Assert.StartsWith("重複：2種類（5ファイル）　　9ファイル", form.Text)
         Assert.Equal("a2.jpg,a3.jpg,b2.jpg", Names(True))
         Assert.Equal("a1.jpg,b1.jpg", Names(False))
@@ -184,7 +183,7 @@ Public Class Form1Tests
         Next
         File.WriteAllText(Path.Combine(exeDir, "設定.ini"), "[F2]:" & dir & vbCrLf & "[No]:0")
         Using p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(exeDir, "3.exe") & """ F2") With {.UseShellExecute = False})
-            If Not p.WaitForExit(60000) Then p.Kill() : Assert.True(False, "自動モードが終わらない")
+            If Not p.WaitForExit(60000) Then p.Kill() : Assert.True(False, "auto mode did not close")
         End Using
         Assert.Equal({"a1.jpg", "b1.jpg", "c.jpg", "d.jpg", "exe", "z1", "z2"}, Directory.GetFileSystemEntries(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
         Assert.Contains("[No]:1", File.ReadAllLines(Path.Combine(exeDir, "設定.ini")))
