@@ -37,10 +37,15 @@ Public Class Form1Tests
         Return form
     End Function
 
+    ''' <summary>Starts with folder in slot F1 and clicks 「2、調査開始」.</summary>
+    Private Function Scan(ByVal folder As String) As Form1
+        Start("[F1]:" & folder & vbCrLf & "[No]:0").Button4.PerformClick()
+        Return form
+    End Function
+
     Private Function Scanned() As Form1
         MakeFiles()
-        Start("[F1]:" & dir & vbCrLf & "[No]:0").Button4.PerformClick()
-        Return form
+        Return Scan(dir)
     End Function
 
     ''' <summary>Answers every message box shown during act with answer, and returns their texts.</summary>
@@ -128,7 +133,7 @@ Public Class Form1Tests
     Public Sub Scan_ReportsNoDuplicatesAndMissingFolder()
         File.WriteAllText(Path.Combine(dir, "x.jpg"), "xx")
         File.WriteAllText(Path.Combine(dir, "y.jpg"), "yy")
-        Start("[F1]:" & dir & vbCrLf & "[No]:0").Button4.PerformClick()
+        Scan(dir)
         Assert.StartsWith("調査結果：重複ファイルはありません　　2ファイル", form.Text)
         Assert.Equal(0, form.ListView1.Items.Count)
 
@@ -168,7 +173,7 @@ Public Class Form1Tests
         Directory.CreateDirectory(win)
         File.WriteAllText(Path.Combine(win, "a1.jpg"), "aaaa")
         File.WriteAllText(Path.Combine(win, "a2.jpg"), "aaaa")
-        Start("[F1]:" & dir & "\C:\Windows" & vbCrLf & "[No]:0").Button4.PerformClick()
+        Scan(dir & "\C:\Windows")
         Assert.Equal("選択ファイルをゴミ箱へ移動しますか？" & vbLf & "C:\Windows フォルダです！" & vbLf, Answering(DialogResult.Yes, AddressOf form.Button2.PerformClick))
         Assert.Equal(2, Directory.GetFiles(win).Length)
     End Sub
