@@ -217,7 +217,7 @@ Public Class Form1
             Case Keys.F8
                 ComboBox1.SelectedIndex = 7
             Case Keys.F9
-                ComboBox1.SelectedIndex = 8
+                If ComboBox1.Items.Count > 8 Then ComboBox1.SelectedIndex = 8
         End Select
     End Sub
 #End Region
@@ -288,7 +288,7 @@ Public Class Form1
             e.Data.GetData(DataFormats.FileDrop, False), String())
 
         '1つ目のファイルのフォルダゲト
-        If fn(0).Substring(fn(0).Length - 5, 5).Contains(".") = False Then
+        If System.IO.Directory.Exists(fn(0)) Then
             foruda = fn(0)
         Else
             foruda = System.IO.Path.GetDirectoryName(fn(0))
@@ -430,37 +430,46 @@ tyousa:
         Dim strHash As String
 
         Dim i As Integer
+        Dim unread As Boolean = False
         ProgressBar1.Maximum = ListView1.Items.Count
         ProgressBar1.Value = 0
         For i = 0 To ListView1.Items.Count - 1
             If canceled = True Then Exit For 'ファイルのオープンとクローズは以下の間で行う事
             fileName = foruda & "\" & ListView1.Items(i).SubItems(0).Text
 
-            Dim fromFL As New System.IO.FileStream( _
-                fileName, _
-                System.IO.FileMode.Open, _
-                System.IO.FileAccess.Read)
+            ' A file that cannot be read (locked, or gone since the listing) keeps an empty hash.
+            Try
+                Using fromFL As New System.IO.FileStream( _
+                    fileName, _
+                    System.IO.FileMode.Open, _
+                    System.IO.FileAccess.Read)
 
-            md5crypro = New _
-                System.Security.Cryptography.MD5CryptoServiceProvider
-            Dim hs As Byte() = md5crypro.ComputeHash(fromFL)
+                    md5crypro = New _
+                        System.Security.Cryptography.MD5CryptoServiceProvider
+                    Dim hs As Byte() = md5crypro.ComputeHash(fromFL)
 
-            md5crypro.Clear()
+                    md5crypro.Clear()
 
-            fromFL.Close()
+                    fromFL.Close()
 
-            '計算ＯＫ！
-            strHash = System.BitConverter.ToString(hs).Replace("-", "")
+                    '計算ＯＫ！
+                    strHash = System.BitConverter.ToString(hs).Replace("-", "")
 
-            ListView1.Items(i).SubItems(3).Text = strHash.ToString
-            hs = Nothing : strHash = Nothing
+                    ListView1.Items(i).SubItems(3).Text = strHash.ToString
+                    hs = Nothing : strHash = Nothing
+                End Using
+            Catch ex As System.IO.IOException
+                unread = True
+            Catch ex As UnauthorizedAccessException
+                unread = True
+            End Try
             ProgressBar1.Value += 1
             Call System.Windows.Forms.Application.DoEvents()
         Next i
 
-        ' Rows not reached before cancelling have an empty hash. Left in, they would all compare
-        ' equal in soto(3) and be grouped as duplicates.
-        If canceled = True Then
+        ' Rows not reached before cancelling, or whose file could not be read, have an empty hash.
+        ' Left in, they would all compare equal in soto(3) and be grouped as duplicates.
+        If canceled = True Or unread = True Then
             If ListView1.Items.Count <> 0 Then
                 For i = ListView1.Items.Count - 1 To 0 Step -1
                     If ListView1.Items(i).SubItems(3).Text = "" Then ListView1.Items.RemoveAt(i)
@@ -688,19 +697,26 @@ tyousa:
         ProgressBar1.Value = 0
 
         ' Walks backwards so RemoveAt does not shift rows not yet visited. A checked row is
-        ' removed even when its file is already gone.
+        ' removed even when its file is already gone, and kept when its file cannot be removed.
+        ' Cancelling the error dialog stops the run as 調査中止 does.
         For i As Integer = ListView1.Items.Count - 1 To 0 Step -1
             If canceled = True Then Exit For '中止ボタンを押された判定
 
             If ListView1.Items(i).Checked = True Then
-                If System.IO.File.Exists(foruda & "\" & ListView1.Items(i).SubItems(0).Text) Then
-                    My.Computer.FileSystem.DeleteFile( _
-                        foruda & "\" & ListView1.Items(i).SubItems(0).Text, _
-                        Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
-                        Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin, _
-                        Microsoft.VisualBasic.FileIO.UICancelOption.ThrowException)
-                End If
-                ListView1.Items.RemoveAt(i)
+                Try
+                    If System.IO.File.Exists(foruda & "\" & ListView1.Items(i).SubItems(0).Text) Then
+                        My.Computer.FileSystem.DeleteFile( _
+                            foruda & "\" & ListView1.Items(i).SubItems(0).Text, _
+                            Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
+                            Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin, _
+                            Microsoft.VisualBasic.FileIO.UICancelOption.ThrowException)
+                    End If
+                    ListView1.Items.RemoveAt(i)
+                Catch ex As OperationCanceledException
+                    canceled = True
+                Catch ex As System.IO.IOException
+                Catch ex As UnauthorizedAccessException
+                End Try
             End If
             ProgressBar1.Value += 1
             Call System.Windows.Forms.Application.DoEvents()

@@ -105,6 +105,8 @@ Public Class Form1Tests
         Raise(form, "OnKeyUp", New KeyEventArgs(Keys.F8))
         Assert.Equal(7, form.ComboBox1.SelectedIndex)
         Assert.False(form.Button4.Enabled)
+        Raise(form, "OnKeyUp", New KeyEventArgs(Keys.F9))
+        Assert.Equal(7, form.ComboBox1.SelectedIndex)
     End Sub
 
     <Fact>
@@ -115,6 +117,15 @@ Public Class Form1Tests
         Raise(form.ListView1, "OnDragDrop", New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
         Assert.Equal("[F1]_" & dir, form.ComboBox1.Items(0))
         Assert.Equal(5, form.ListView1.Items.Count)
+
+        ' A dotted folder name is still a folder.
+        Dim dotted = Path.Combine(dir, "pics.v2")
+        Directory.CreateDirectory(dotted)
+        For Each n In {"p1.jpg", "p2.jpg"} : File.WriteAllText(Path.Combine(dotted, n), "pp") : Next
+        data = New DataObject(DataFormats.FileDrop, New String() {dotted})
+        Raise(form.ListView1, "OnDragDrop", New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Assert.Equal("[F1]_" & dotted, form.ComboBox1.Items(0))
+        Assert.Equal(2, form.ListView1.Items.Count)
     End Sub
 
     <Fact>
@@ -130,7 +141,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Scan_ReportsNoDuplicatesAndMissingFolder()
+    Public Sub Scan_ReportsNoDuplicatesMissingFolderAndSkipsALockedFile()
         File.WriteAllText(Path.Combine(dir, "x.jpg"), "xx")
         File.WriteAllText(Path.Combine(dir, "y.jpg"), "yy")
         Scan(dir)
@@ -140,6 +151,13 @@ Public Class Form1Tests
         Directory.Delete(dir, True)
         Assert.Equal("調査フォルダがありません！" & vbLf, Answering(DialogResult.OK, AddressOf form.Button4.PerformClick))
         Directory.CreateDirectory(dir)
+
+        MakeFiles()
+        Using New FileStream(Path.Combine(dir, "a1.jpg"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            form.Button4.PerformClick()
+        End Using
+        Assert.Equal("a2.jpg,a3.jpg,b1.jpg,b2.jpg", String.Join(",", From it As ListViewItem In form.ListView1.Items Order By it.Text Select it.Text))
+        Assert.True(form.Button4.Enabled)
     End Sub
 
     <Fact>
@@ -168,7 +186,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Delete_RefusesAFolderUnderCWindows()
+    Public Sub Delete_RefusesCWindowsAndKeepsAFileItCannotRemove()
         Dim win = Path.Combine(dir, "C:", "Windows")
         Directory.CreateDirectory(win)
         File.WriteAllText(Path.Combine(win, "a1.jpg"), "aaaa")
@@ -176,6 +194,20 @@ Public Class Form1Tests
         Scan(dir & "\C:\Windows")
         Assert.Equal("選択ファイルをゴミ箱へ移動しますか？" & vbLf & "C:\Windows フォルダです！" & vbLf, Answering(DialogResult.Yes, AddressOf form.Button2.PerformClick))
         Assert.Equal(2, Directory.GetFiles(win).Length)
+
+        form.Close()
+        Dim a2 = Path.Combine(dir, "a2.jpg")
+        Scanned()
+        Process.Start("chattr", "+i " & a2).WaitForExit()
+        Try
+            Answering(DialogResult.Yes, AddressOf form.Button2.PerformClick)
+        Finally
+            Process.Start("chattr", "-i " & a2).WaitForExit()
+        End Try
+        Assert.True(File.Exists(a2))
+        Assert.False(File.Exists(Path.Combine(dir, "a3.jpg")))
+        Assert.Equal("a2.jpg", Names(True))
+        Assert.True(form.ListView1.Enabled AndAlso form.Button4.Enabled)
     End Sub
 
     <Fact>
