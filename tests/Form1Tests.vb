@@ -156,7 +156,8 @@ Public Class Form1Tests
         Using New FileStream(Path.Combine(dir, "a1.jpg"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
             form.Button4.PerformClick()
         End Using
-        Assert.Equal("a2.jpg,a3.jpg,b1.jpg,b2.jpg", String.Join(",", From it As ListViewItem In form.ListView1.Items Order By it.Text Select it.Text))
+        Assert.Equal("a2.jpg,b1.jpg", Names(False))
+        Assert.Equal("a3.jpg,b2.jpg", Names(True))
         Assert.True(form.Button4.Enabled)
     End Sub
 
