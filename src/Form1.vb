@@ -269,7 +269,7 @@ Public Class Form1
 #End Region
 
 #Region "Ｄ＆Ｄ"
-    Private Sub TextBox1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ListView1.DragEnter, ComboBox1.DragEnter
+    Private Sub ListView1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ListView1.DragEnter, ComboBox1.DragEnter
         'コントロール内にドラッグされたとき実行される
         'ドラッグされているデータがファイルならば、カーソルを変える
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
@@ -279,7 +279,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub TextBox1_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ComboBox1.DragDrop, ListView1.DragDrop
+    Private Sub ListView1_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ComboBox1.DragDrop, ListView1.DragDrop
         'コントロール内にドロップされたとき実行される
         '渡されたファイル名を取得する
         PictureBox1.BackgroundImage = Nothing
@@ -626,7 +626,7 @@ tyousa:
 #End Region
 
 #Region "自動チェック"
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ListView1.EndUpdate()
         ListView1.Visible = True
         PictureBox1.BackgroundImage = Nothing
