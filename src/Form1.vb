@@ -485,17 +485,17 @@ tyousa:
 
 #Region "１回目のシンク処理"
     ''' <summary>
-    ''' non is the column compared: 2 for size, 3 for hash. Afterwards only rows whose value occurs
+    ''' Compares the given column: 2 for size, 3 for hash. Afterwards only rows whose value occurs
     ''' at least twice remain; otherwise the list ends empty.
     ''' </summary>
-    Private Sub soto(ByVal non As Byte)
+    Private Sub soto(ByVal column As Byte)
         ProgressBar3.Maximum = ListView1.Items.Count
         ProgressBar3.Value = 0
 
         'AからＺ及び昇順降順入れ替えソート
         If ListView1.Items.Count >= 3 Then
             'ソート
-            ListView1.ListViewItemSorter = New ListViewItemComparer(non)
+            ListView1.ListViewItemSorter = New ListViewItemComparer(column)
             ListView1.ListViewItemSorter = Nothing
 
             ' Drops every row whose value differs from both neighbours, i.e. a value seen once.
@@ -504,11 +504,11 @@ tyousa:
             ' after a RemoveAt. Example by size: 10,20,20,30 keeps both 20s here, then the end
             ' checks drop 10 and 30.
             For i = ListView1.Items.Count - 2 To 1 Step -1
-                If ListView1.Items(i).SubItems(non).Text <> ListView1.Items(i - 1).SubItems(non).Text And ListView1.Items(i).SubItems(non).Text <> ListView1.Items(i + 1).SubItems(non).Text Then
+                If ListView1.Items(i).SubItems(column).Text <> ListView1.Items(i - 1).SubItems(column).Text And ListView1.Items(i).SubItems(column).Text <> ListView1.Items(i + 1).SubItems(column).Text Then
 
                     ListView1.Items.RemoveAt(i)
                 End If
-                If non = 2 Then ProgressBar3.Value += 1
+                If column = 2 Then ProgressBar3.Value += 1
                 Call System.Windows.Forms.Application.DoEvents()
             Next i
         End If
@@ -516,13 +516,13 @@ tyousa:
         'First追加 ＆　Last追加
         ProgressBar3.Value = 0
         If ListView1.Items.Count > 1 Then
-            If ListView1.Items(0).SubItems(non).Text <> ListView1.Items(1).SubItems(non).Text Then
+            If ListView1.Items(0).SubItems(column).Text <> ListView1.Items(1).SubItems(column).Text Then
                 ListView1.Items.RemoveAt(0)
             End If
         End If
 
         If ListView1.Items.Count > 1 Then
-            If ListView1.Items(ListView1.Items.Count - 1).SubItems(non).Text <> ListView1.Items(ListView1.Items.Count - 2).SubItems(non).Text Then
+            If ListView1.Items(ListView1.Items.Count - 1).SubItems(column).Text <> ListView1.Items(ListView1.Items.Count - 2).SubItems(column).Text Then
                 ListView1.Items.RemoveAt(ListView1.Items.Count - 1)
             End If
         End If
@@ -531,7 +531,7 @@ tyousa:
         If ListView1.Items.Count <= 1 Then
             ListView1.Items.Clear()
         ElseIf ListView1.Items.Count <= 2 Then
-            If ListView1.Items(0).SubItems(non).Text <> ListView1.Items(1).SubItems(non).Text Then
+            If ListView1.Items(0).SubItems(column).Text <> ListView1.Items(1).SubItems(column).Text Then
                 ListView1.Items.Clear()
             Else
                 '重複あり
@@ -545,7 +545,7 @@ tyousa:
 
 #Region "色わけ"
     Private Sub irowake()
-        Dim merge2 As Byte = 0
+        Dim groupCount As Byte = 0
 
         'ソート処理済みなので、重複はビールの飲みすぎで隣り合っている
         If ListView1.Items.Count > 1 Then
@@ -566,45 +566,45 @@ tyousa:
             col(5) = Color.FromArgb(255, 230, 255, 220)
             col(6) = Color.FromArgb(255, 255, 230, 255)
 
-            Dim merge As Byte = 0
-            merge2 = 0
+            Dim colorIndex As Byte = 0
+            groupCount = 0
 
             If ListView1.Items.Count > 1 Then
-                '最後に決めたＭＤ５ｖａｌと次の行の違うならMergeをアップ
-                merge2 = 0
-                ' Column 4 is always "", so the first row always counts as a new hash. merge then
-                ' starts at colour 1 and merge2 at 1.
+                '最後に決めたＭＤ５ｖａｌと次の行の違うならcolorIndexをアップ
+                groupCount = 0
+                ' Column 4 is always "", so the first row always counts as a new hash. colorIndex then
+                ' starts at colour 1 and groupCount at 1.
                 Dim md5val As String = ListView1.Items(0).SubItems(4).Text '仮
 
-                ' This relies on the hash sort leaving equal hashes in one run. merge steps
+                ' This relies on the hash sort leaving equal hashes in one run. colorIndex steps
                 ' through the seven colours as 1..6, 0, 1..., so neighbouring runs never share a
-                ' colour. merge2 counts the runs, i.e. the number of duplicate sets.
+                ' colour. groupCount counts the runs, i.e. the number of duplicate sets.
                 For i As Integer = 0 To (ListView1.Items.Count - 1)
                     If md5val <> ListView1.Items(i).SubItems(3).Text Then
                         md5val = ListView1.Items(i).SubItems(3).Text
-                        merge2 += 1
-                        If merge = 6 Then
-                            merge = 0
+                        groupCount += 1
+                        If colorIndex = 6 Then
+                            colorIndex = 0
                         Else
-                            merge += 1
+                            colorIndex += 1
                         End If
                     End If
                     ListView1.Items(i).UseItemStyleForSubItems = True 'セルのサブアイテムにも適用
-                    ListView1.Items(i).BackColor = col(merge)
+                    ListView1.Items(i).BackColor = col(colorIndex)
                 Next i
             End If
         End If
 
-        ' merge2 is zero only when no duplicate set remains. In that case auto-check and
+        ' groupCount is zero only when no duplicate set remains. In that case auto-check and
         ' cancel/uncheck are disabled.
-        If merge2 <> 0 Then
+        If groupCount <> 0 Then
             Button3.Enabled = True
             Button1.Enabled = True
         Else
             Button3.Enabled = False
             Button1.Enabled = False
         End If
-        Me.Text = "重複：" & merge2 & "種類（" & ListView1.Items.Count & "ファイル）"
+        Me.Text = "重複：" & groupCount & "種類（" & ListView1.Items.Count & "ファイル）"
     End Sub
 
 #End Region
