@@ -130,8 +130,8 @@ Public Class Form1
         ' Only slots holding an existing folder are saved. An empty slot gives "", which fails
         ' Directory.Exists.
         For i = 1 To 8
-            Dim fruda As String = ComboBox1.Items(i - 1).ToString.Replace("[F" & i & "]_", "")
-            If System.IO.Directory.Exists(fruda) Then Form1Set.WriteLine("[F" & i & "]:" & fruda)
+            Dim folder As String = ComboBox1.Items(i - 1).ToString.Replace("[F" & i & "]_", "")
+            If System.IO.Directory.Exists(folder) Then Form1Set.WriteLine("[F" & i & "]:" & folder)
         Next i
 
         Form1Set.WriteLine("[No]:" & ComboBox1.SelectedIndex)
@@ -367,12 +367,12 @@ tyousa:
             foruda, "*.*")
 
             If canceled = True Then Exit For
-            Dim fl2 As New System.IO.FileInfo(f)
-            If fl2.Length <> 0 Then
+            Dim fileInfo As New System.IO.FileInfo(f)
+            If fileInfo.Length <> 0 Then
                 ' Columns are 0 name, 1 modified date, 2 size, 3 MD5, and 4 always empty (irowake
                 ' uses it as a start value). Zero-byte files are never listed, so they never form
                 ' a group.
-                Dim buff() As String = {System.IO.Path.GetFileName(f), "", CStr(fl2.Length), "", ""}
+                Dim buff() As String = {System.IO.Path.GetFileName(f), "", CStr(fileInfo.Length), "", ""}
                 ListView1.Items.Add(New ListViewItem(buff))
             End If
             ProgressBar2.Value += 1
@@ -412,11 +412,11 @@ tyousa:
     Private Sub kousinbi()
         If ListView1.Items.Count = 0 Then Exit Sub
 
-        For i2 As Integer = 0 To ListView1.Items.Count - 1
-            Dim FL As String = Me.foruda & "\" & ListView1.Items.Item(i2).SubItems(0).Text
+        For i As Integer = 0 To ListView1.Items.Count - 1
+            Dim FL As String = Me.foruda & "\" & ListView1.Items.Item(i).SubItems(0).Text
             ' Dates are read only for rows that survived both passes.
-            ListView1.Items.Item(i2).SubItems(1).Text = FileDateTime(FL)
-        Next i2
+            ListView1.Items.Item(i).SubItems(1).Text = FileDateTime(FL)
+        Next i
     End Sub
 
 #End Region
@@ -426,7 +426,7 @@ tyousa:
         If ListView1.Items.Count = 0 Then Exit Sub
 
         Dim fileName As String
-        Dim md5crypro As System.Security.Cryptography.MD5CryptoServiceProvider
+        Dim md5crypto As System.Security.Cryptography.MD5CryptoServiceProvider
         Dim strHash As String
 
         Dim i As Integer
@@ -444,11 +444,11 @@ tyousa:
                     System.IO.FileMode.Open, _
                     System.IO.FileAccess.Read)
 
-                    md5crypro = New _
+                    md5crypto = New _
                         System.Security.Cryptography.MD5CryptoServiceProvider
-                    Dim hs As Byte() = md5crypro.ComputeHash(fromFL)
+                    Dim hs As Byte() = md5crypto.ComputeHash(fromFL)
 
-                    md5crypro.Clear()
+                    md5crypto.Clear()
 
                     fromFL.Close()
 
