@@ -248,9 +248,7 @@ Public Class Form1
 
     Private Sub ファイルを開くToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ファイルを開くToolStripMenuItem.Click
         Dim i As Integer = ListView1.SelectedItems(0).Index
-        Dim shell As _
-            Object = CreateObject( _
-                "Shell.Application")
+        Dim shell As Object = CreateObject("Shell.Application")
 
         Call shell.ShellExecute(foruda & "\" & ListView1.Items(i).SubItems(0).Text)
     End Sub
@@ -258,9 +256,7 @@ Public Class Form1
 
     Private Sub Label2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label2.Click
         If System.IO.File.Exists(System.Windows.Forms.Application.StartupPath & "\説明.html") Then
-            Dim shell As _
-                Object = CreateObject( _
-                    "Shell.Application")
+            Dim shell As Object = CreateObject("Shell.Application")
 
             Call shell.ShellExecute(System.Windows.Forms.Application.StartupPath & "\説明.html")
         End If
@@ -444,19 +440,15 @@ tyousa:
                     System.IO.FileMode.Open, _
                     System.IO.FileAccess.Read)
 
-                    md5crypto = New _
-                        System.Security.Cryptography.MD5CryptoServiceProvider
+                    md5crypto = New System.Security.Cryptography.MD5CryptoServiceProvider
                     Dim hs As Byte() = md5crypto.ComputeHash(fromFL)
 
                     md5crypto.Clear()
 
-                    fromFL.Close()
-
                     '計算ＯＫ！
                     strHash = System.BitConverter.ToString(hs).Replace("-", "")
 
-                    ListView1.Items(i).SubItems(3).Text = strHash.ToString
-                    hs = Nothing : strHash = Nothing
+                    ListView1.Items(i).SubItems(3).Text = strHash
                 End Using
             Catch ex As System.IO.IOException
                 unread = True
